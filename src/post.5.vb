@@ -19,37 +19,6 @@ Module post
     Private LLZip As String
     Private LLPhone As String
 
-    Private RefFirstName() As String
-    Private RefLastName() As String
-    Private RefPhone() As String
-
-    Private psLastName(,) As String
-    Private psFirstName(,) As String
-    Private psAddress(,) As String
-    Private psCity(,) As String
-    Private psState(,) As String
-    Private psZip(,) As String
-    Private psPhone(,) As String
-
-    Private AccountNumber As String
-
-    Private landlordVerification As Boolean
-    Private referenceVerification As Boolean
-
-    Private arrSkipResponseList As System.Collections.ArrayList
-    Private arrInquiryList As System.Collections.ArrayList
-    Private arrLLPhoneSearchList As System.Collections.ArrayList
-
-    ''' <summary>
-    ''' Every value taken from data passes through here, so characters such as &lt; and &amp; in
-    ''' names or notes come out as text rather than markup. Non-string values are converted with
-    ''' CStr, and Nothing becomes an empty string.
-    ''' </summary>
-    Private Function encodeText(ByVal value As Object) As String
-        If value Is Nothing Then Return ""
-        Return System.Net.WebUtility.HtmlEncode(CStr(value))
-    End Function
-
     Sub buildLPNVr()
 
         'LANDLORD VERIFICATION

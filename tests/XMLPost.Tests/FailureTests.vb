@@ -1,0 +1,59 @@
+Public Class FailureTests
+    ' Job 7: a refused connection is logged in error_<name>.xml and the next port is tried.
+    <Fact>
+    Public Sub UnreachableServiceIsLoggedAndTheNextPortTried()
+        Dim dir As String = Folder()
+        Dim port As Integer = FreePort()
+        Using service As Process = Run.Service(port)
+            Assert.Equal(0, XMLPost(dir, "request.xml", "127.0.0.1:" & (port - 1), "NOSHOW", ".\reports"))
+            service.Kill()
+        End Using
+        Dim log As XElement = XElement.Load(Path.Combine(dir, "reports", "error_request.xml"))
+        Assert.Equal("ErrorResponse", log.Name.LocalName)
+        Assert.Contains("Host: 127.0.0.1:" & (port - 1) & ", File Name: request.xml", log.<ErrorMessage>.Value)
+        Assert.Contains("Port: " & port, File.ReadAllText(Path.Combine(dir, "reports", "request.html")))
+    End Sub
+
+    ' Job 6: a malformed answer gives error_<name>.html with the parser's message, and an answer
+    ' with no ">" is cut to nothing and gives noDataMsg.
+    <Fact>
+    Public Sub BadAnswerGivesAnErrorReport()
+        Dim port As Integer = FreePort()
+        Dim dir As String = Folder()
+        Answering(port, "<SolneTiaResponses><RequestData></Oops>", Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW"))
+        Assert.Contains("Oops", File.ReadAllText(Path.Combine(dir, "error_request.html")))
+
+        dir = Folder()
+        Answering(port, "no markup at all", Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW"))
+        Assert.Contains("Please check the information submitted", File.ReadAllText(Path.Combine(dir, "error_request.html")))
+    End Sub
+
+    ' Serves one connection on port as the service does, with the given answer, while run runs.
+    Private Sub Answering(ByVal port As Integer, ByVal answer As String, ByVal run As Action)
+        Dim listener As New TcpListener(IPAddress.Loopback, port)
+        listener.Start()
+        Dim server As Task = Task.Run(
+            Sub()
+                Using client As TcpClient = listener.AcceptTcpClient()
+                    Dim stream As NetworkStream = client.GetStream()
+                    Dim buffer(8191) As Byte, received As String = ""
+                    Do Until received.Contains("</Request>")
+                        received &= Text.Encoding.UTF8.GetString(buffer, 0, stream.Read(buffer, 0, buffer.Length))
+                    Loop
+                    stream.Write(Text.Encoding.UTF8.GetBytes("ACK"), 0, 3)
+                    Threading.Thread.Sleep(300)
+                    Dim data As Byte() = Text.Encoding.UTF8.GetBytes(answer)
+                    stream.Write(data, 0, data.Length)
+                    client.Client.Shutdown(SocketShutdown.Send)
+                    Do While stream.Read(buffer, 0, buffer.Length) > 0
+                    Loop
+                End Using
+            End Sub)
+        Try
+            run()
+            Assert.True(server.Wait(10000))
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,75 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' Runs the built programs as their users do: each XMLPost run is a mono process of its own, started
+' in a fresh folder, since the program serves one request per run and keeps its state in module fields.
+Public Module Run
+    Private ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+
+    ' A fresh folder with request.xml: the README's example request with the given fields changed
+    ' (name, value pairs; Nothing removes the field).
+    Public Function Folder(ParamArray changes() As String) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "xmlpost-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "reports"))
+        Dim request As XElement = XElement.Load(Path.Combine(Bin, "example.xml"))
+        For i As Integer = 0 To changes.Length - 1 Step 2
+            request.SetElementValue(changes(i), changes(i + 1))
+        Next
+        request.Save(Path.Combine(dir, "request.xml"))
+        Return dir
+    End Function
+
+    Public Function Start(ByVal program As String, ByVal dir As String, ParamArray args() As String) As Process
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Bin, program) & """ " & String.Join(" ", args.Select(Function(a) """" & a & """"))) With {
+            .WorkingDirectory = dir, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim p As Process = Process.Start(info)
+        p.BeginErrorReadLine()
+        Return p
+    End Function
+
+    ' Runs XMLPost in dir and returns its exit code.
+    Public Function XMLPost(ByVal dir As String, ParamArray args() As String) As Integer
+        Using p As Process = Start("XMLPost.exe", dir, args)
+            p.BeginOutputReadLine()
+            Dim ended As Boolean = p.WaitForExit(60000)
+            If Not ended Then p.Kill()
+            Assert.True(ended, "XMLPost did not end")
+            Return p.ExitCode
+        End Using
+    End Function
+
+    ' Starts the verification stand-in on port and waits until it listens.
+    Public Function Service(ByVal port As Integer) As Process
+        Dim p As Process = Start("VerificationService.exe", Bin, port.ToString())
+        Assert.StartsWith("Verification stand-in listening", p.StandardOutput.ReadLine())
+        Return p
+    End Function
+
+    ' A port in 7016..7038 on which nothing listens, nor on the port below it.
+    Public Function FreePort() As Integer
+        For port As Integer = 7016 To 7038
+            If Free(port) AndAlso Free(port - 1) Then Return port
+        Next
+        Throw New InvalidOperationException("no free port in 7016..7038")
+    End Function
+
+    Private Function Free(ByVal port As Integer) As Boolean
+        Dim listener As New TcpListener(IPAddress.Loopback, port)
+        Try
+            listener.Start()
+            Return True
+        Catch ex As SocketException
+            Return False
+        Finally
+            listener.Stop()
+        End Try
+    End Function
+
+    ' The text of the report's section with the given id, up to the next section.
+    Public Function Section(ByVal html As String, ByVal id As String) As String
+        Dim start As Integer = html.IndexOf("<div id=""" & id & """>")
+        Assert.True(start >= 0, id & " missing")
+        Dim [end] As Integer = html.IndexOf(vbTab & "<div id=", start + 1)
+        Return html.Substring(start, If([end] < 0, html.Length, [end]) - start)
+    End Function
+End Module

@@ -1184,12 +1184,12 @@ Partial Module post
                 ' report. Because reqFile is ByRef, the caller's file name changes too.
                 reqFile = "error_" & reqFile
                 location2Short = InStr(reqFile, ".")
-                htmlFilePath = Left(reqFile, location2Short) & "html"
+                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
                 reqFile = "error_" & reqFile
                 location2Short = InStr(reqFile, ".")
-                htmlFilePath = Left(reqFile, location2Short) & "html"
+                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
 
@@ -1217,12 +1217,12 @@ Partial Module post
                 ' and the empty-answer case raised above.
                 reqFile = "error_" & reqFile
                 location2Short = InStr(reqFile, ".")
-                htmlFilePath = Left(reqFile, location2Short) & "html"
+                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
                 reqFile = "error_" & reqFile
                 location2Short = InStr(reqFile, ".")
-                htmlFilePath = Left(reqFile, location2Short) & "html"
+                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
 
@@ -1247,12 +1247,12 @@ Partial Module post
                 ' step or a failed value conversion while reading.
                 reqFile = "error_" & reqFile
                 location2Short = InStr(reqFile, ".")
-                htmlFilePath = Left(reqFile, location2Short) & "html"
+                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
                 reqFile = "error_" & reqFile
                 location2Short = InStr(reqFile, ".")
-                htmlFilePath = Left(reqFile, location2Short) & "html"
+                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
             startHTML()

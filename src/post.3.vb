@@ -324,7 +324,7 @@ Partial Module post
                             htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "Address: <br/>" & vbCrLf
                             htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "<div class=""ssnaddress"">" & vbCrLf
                             htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(.Addr3) & "<br/>" & vbCrLf
-                            htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(.City3) & ", " & encodeText(.State2) & " " & encodeText(.Zip3) & vbCrLf
+                            htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(.City3) & ", " & encodeText(.State3) & " " & encodeText(.Zip3) & vbCrLf
                             htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                         End If
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf

@@ -566,10 +566,8 @@ Partial Module post
     Private Sub checkState(ByRef inState As String, ByRef inName As String)
         If inState <> "" Then
             Dim statelist As String = ",AL,AK,AZ,AR,CA,CO,CT,DE,DC,FL,GA,HI,ID,IL,IN,IA,KS,KY,LA,ME,MD,MA,MI,MN,MS,MO,MT,NE,NV,NH,NJ,NM,NY,NC,ND,OH,OK,OR,PA,RI,SC,SD,TN,TX,UT,VT,VA,WA,WV,WI,WY,"
-            If inState.Length <> 2 Then
-                If InStr(statelist, "," & UCase(inState) & ",") > 0 Then
-                    errors.Add(inState & " is not a correct format for " & inName)
-                End If
+            If inState.Length <> 2 OrElse InStr(statelist, "," & UCase(inState) & ",") = 0 Then
+                errors.Add(inState & " is not a correct format for " & inName)
             End If
         End If
     End Sub

@@ -15,17 +15,19 @@ Public Class FailureTests
     End Sub
 
     ' Job 6: a malformed answer gives error_<name>.html with the parser's message, and an answer
-    ' with no ">" is cut to nothing and gives noDataMsg.
+    ' with no ">" is cut to nothing and gives noDataMsg; both beside the other reports.
     <Fact>
     Public Sub BadAnswerGivesAnErrorReport()
         Dim port As Integer = FreePort()
         Dim dir As String = Folder()
-        Answering(port, "<SolneTiaResponses><RequestData></Oops>", Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW"))
-        Assert.Contains("Oops", File.ReadAllText(Path.Combine(dir, "error_request.html")))
+        Directory.CreateDirectory(Path.Combine(dir, "in"))
+        File.Move(Path.Combine(dir, "request.xml"), Path.Combine(dir, "in", "request.xml"))
+        Answering(port, "<SolneTiaResponses><RequestData></Oops>", Sub() XMLPost(dir, ".\in\request.xml", "127.0.0.1:" & port, "NOSHOW"))
+        Assert.Contains("Oops", File.ReadAllText(Path.Combine(dir, "in", "error_request.html")))
 
         dir = Folder()
-        Answering(port, "no markup at all", Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW"))
-        Assert.Contains("Please check the information submitted", File.ReadAllText(Path.Combine(dir, "error_request.html")))
+        Answering(port, "no markup at all", Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW", ".\reports"))
+        Assert.Contains("Please check the information submitted", File.ReadAllText(Path.Combine(dir, "reports", "error_request.html")))
     End Sub
 
     ' Serves one connection on port as the service does, with the given answer, while run runs.

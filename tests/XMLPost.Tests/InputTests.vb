@@ -51,15 +51,17 @@ Public Class InputTests
     <Fact>
     Public Sub BrokenRulesAreListedBesideTheRequest()
         Dim dir As String = Folder("SSN", "111-11-1111", "HomePhone", "555010010", "Zip", "9000", "DOB", "notadate",
-                                   "BankCheckAmount", "-5", "LandlordPhone", Nothing)
+                                   "BankCheckAmount", "-5", "State", "ZZ", "EmployerState", "California", "LandlordState", "ca", "LandlordPhone", Nothing)
         XMLPost(dir, "request.xml", "127.0.0.1:" & FreePort(), "NOSHOW", ".\missing")
         Dim html As String = File.ReadAllText(Path.Combine(dir, "error_request.html"))
         Assert.Contains("<h3>Validation Error</h3>", html)
         For Each message As String In {"Custom path: .\missing\ does not exists.", "111-11-1111 is not a correct format for SSN",
                 "555010010 is not a correct format for HomePhone", "9000 is not a correct format for Zip", "notadate is not a correct format for DOB",
-                "-5 is not a correct format for BankCheckAmount", "Landlord Phone Number not provided"}
+                "-5 is not a correct format for BankCheckAmount", "ZZ is not a correct format for State",
+                "California is not a correct format for EmployerState", "Landlord Phone Number not provided"}
             Assert.Contains(message, html)
         Next
+        Assert.DoesNotContain("ca is not", html)
         Assert.False(File.Exists(Path.Combine(dir, "resp_request.xml")))
     End Sub
 

@@ -14,6 +14,7 @@ Public Class ReportTests
         Assert.EndsWith("</SolneTiaResponses>", answer)
         Dim html As String = File.ReadAllText(Path.Combine(dir, "reports", "request.html"))
         Assert.Contains("SSN: 512-34-****", Section(html, "uploadedinfo"))
+        Assert.Contains("Midcity, NV 89001", Section(html, "ssnresponse"))
         Dim piv As String = Section(html, "pivresponse")
         Assert.Contains("12 Oak Street<br/>", piv)
         Assert.DoesNotContain("Elm", piv)

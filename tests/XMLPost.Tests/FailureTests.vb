@@ -19,9 +19,7 @@ Public Class FailureTests
     <Fact>
     Public Sub BadAnswerGivesAnErrorReport()
         Dim port As Integer = FreePort()
-        Dim dir As String = Folder()
-        Directory.CreateDirectory(Path.Combine(dir, "in"))
-        File.Move(Path.Combine(dir, "request.xml"), Path.Combine(dir, "in", "request.xml"))
+        Dim dir As String = Subfolder()
         Answering(port, "<SolneTiaResponses><RequestData></Oops>", Sub() XMLPost(dir, ".\in\request.xml", "127.0.0.1:" & port, "NOSHOW"))
         Assert.Contains("Oops", File.ReadAllText(Path.Combine(dir, "in", "error_request.html")))
 

@@ -3,10 +3,8 @@ Public Class InputTests
     ' there when no report folder is given.
     <Fact>
     Public Sub RequestInASubfolderIsAnsweredThere()
-        Dim dir As String = Folder()
+        Dim dir As String = Subfolder()
         Dim port As Integer = FreePort()
-        Directory.CreateDirectory(Path.Combine(dir, "in"))
-        File.Move(Path.Combine(dir, "request.xml"), Path.Combine(dir, "in", "request.xml"))
         Using service As Process = Run.Service(port)
             Assert.Equal(0, XMLPost(dir, ".\in\request.xml", "127.0.0.1:" & port, "noshow"))
             service.Kill()

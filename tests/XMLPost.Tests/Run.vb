@@ -18,6 +18,14 @@ Public Module Run
         Return dir
     End Function
 
+    ' A fresh folder with the example request in its subfolder "in".
+    Public Function Subfolder() As String
+        Dim dir As String = Folder()
+        Directory.CreateDirectory(Path.Combine(dir, "in"))
+        File.Move(Path.Combine(dir, "request.xml"), Path.Combine(dir, "in", "request.xml"))
+        Return dir
+    End Function
+
     Public Function Start(ByVal program As String, ByVal dir As String, ParamArray args() As String) As Process
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(Bin, program) & """ " & String.Join(" ", args.Select(Function(a) """" & a & """"))) With {
             .WorkingDirectory = dir, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}

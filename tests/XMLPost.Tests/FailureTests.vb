@@ -3,15 +3,13 @@ Public Class FailureTests
     <Fact>
     Public Sub UnreachableServiceIsLoggedAndTheNextPortTried()
         Dim dir As String = Folder()
-        Dim port As Integer = FreePort()
-        Using service As Process = Run.Service(port)
-            Assert.Equal(0, XMLPost(dir, "request.xml", "127.0.0.1:" & (port - 1), "NOSHOW", ".\reports"))
-            service.Kill()
+        Using service As New Service()
+            Assert.Equal(0, XMLPost(dir, "request.xml", "127.0.0.1:" & (service.Port - 1), "NOSHOW", ".\reports"))
+            Dim log As XElement = XElement.Load(Path.Combine(dir, "reports", "error_request.xml"))
+            Assert.Equal("ErrorResponse", log.Name.LocalName)
+            Assert.Contains("Host: 127.0.0.1:" & (service.Port - 1) & ", File Name: request.xml", log.<ErrorMessage>.Value)
+            Assert.Contains("Port: " & service.Port, File.ReadAllText(Path.Combine(dir, "reports", "request.html")))
         End Using
-        Dim log As XElement = XElement.Load(Path.Combine(dir, "reports", "error_request.xml"))
-        Assert.Equal("ErrorResponse", log.Name.LocalName)
-        Assert.Contains("Host: 127.0.0.1:" & (port - 1) & ", File Name: request.xml", log.<ErrorMessage>.Value)
-        Assert.Contains("Port: " & port, File.ReadAllText(Path.Combine(dir, "reports", "request.html")))
     End Sub
 
     ' Job 6: a malformed answer gives error_<name>.html with the parser's message, and an answer

@@ -4,13 +4,11 @@ Public Class InputTests
     <Fact>
     Public Sub RequestInASubfolderIsAnsweredThere()
         Dim dir As String = Subfolder()
-        Dim port As Integer = FreePort()
-        Using service As Process = Run.Service(port)
-            Assert.Equal(0, XMLPost(dir, ".\in\request.xml", "127.0.0.1:" & port, "noshow"))
-            service.Kill()
+        Using service As New Service()
+            Assert.Equal(0, XMLPost(dir, ".\in\request.xml", "127.0.0.1:" & service.Port, "noshow"))
+            Assert.Contains("<SolneTiaResponses>", File.ReadAllText(Path.Combine(dir, "in", "resp_request.xml")))
+            Assert.Contains("Port: " & service.Port, File.ReadAllText(Path.Combine(dir, "in", "request.html")))
         End Using
-        Assert.Contains("<SolneTiaResponses>", File.ReadAllText(Path.Combine(dir, "in", "resp_request.xml")))
-        Assert.Contains("Port: " & port, File.ReadAllText(Path.Combine(dir, "in", "request.html")))
     End Sub
 
     ' Job 2: a missing file or one that is not ".xml" gets the message box and nothing is written.

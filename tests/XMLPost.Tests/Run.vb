@@ -3,7 +3,7 @@
 ' Runs the built programs as their users do: each XMLPost run is a mono process of its own, started
 ' in a fresh folder, since the program serves one request per run and keeps its state in module fields.
 Public Module Run
-    Private ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    Friend ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
 
     ' A fresh folder with request.xml: the README's example request with the given fields changed
     ' (name, value pairs; Nothing removes the field).
@@ -46,13 +46,6 @@ Public Module Run
         End Using
     End Function
 
-    ' Starts the verification stand-in on port and waits until it listens.
-    Public Function Service(ByVal port As Integer) As Process
-        Dim p As Process = Start("VerificationService.exe", Bin, port.ToString())
-        Assert.StartsWith("Verification stand-in listening", p.StandardOutput.ReadLine())
-        Return p
-    End Function
-
     ' A port in 7016..7038 on which nothing listens, nor on the port below it.
     Public Function FreePort() As Integer
         For port As Integer = 7016 To 7038
@@ -81,3 +74,19 @@ Public Module Run
         Return html.Substring(start, If([end] < 0, html.Length, [end]) - start)
     End Function
 End Module
+
+' The verification stand-in, listening on a free port until it is disposed.
+Public Class Service
+    Implements IDisposable
+    Public ReadOnly Port As Integer = FreePort()
+    Private ReadOnly stub As Process = Start("VerificationService.exe", Bin, Port.ToString())
+
+    Public Sub New()
+        Assert.StartsWith("Verification stand-in listening", stub.StandardOutput.ReadLine())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        stub.Kill()
+        stub.Dispose()
+    End Sub
+End Class

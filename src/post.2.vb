@@ -550,6 +550,10 @@ Partial Module post
                                                                                 Exit Do
                                                                             End If
 
+                                                                        ' Closing tag of a lookup with no listings.
+                                                                        Case "PhoneLookup"
+                                                                            Exit Do
+
                                                                     End Select
                                                                 Loop
 
@@ -805,11 +809,10 @@ Partial Module post
                                                                             'DO NOTHING
 
                                                                         Case "Ref1PhoneLookup", "Ref2PhoneLookup", "Ref3PhoneLookup", "Ref4PhoneLookup", "Ref5PhoneLookup"
-                                                                            ' Closing tag of the reference lookup. The extra
-                                                                            ' Read steps past it, the listing index is reset for
-                                                                            ' the next reference, and zcount counts the lookups
-                                                                            ' completed.
-                                                                            Reader.Read()
+                                                                            ' Closing tag of the reference lookup. The listing
+                                                                            ' index is reset for the next reference, and zcount
+                                                                            ' counts the lookups completed. The enclosing loop's
+                                                                            ' Read steps past the tag.
                                                                             iP = -1
                                                                             zcount = zcount + 1
                                                                             Exit Do
@@ -1178,6 +1181,8 @@ Partial Module post
             endHTML(swHTMLReports, showRpt, htmlFilePath)
 
         Catch IOex As IOException
+            ' The report file opened before parsing is closed first; it stays empty.
+            If swHTMLReports IsNot Nothing Then swHTMLReports.Close()
             ' Recreate the report file with an error message
             If pathReport <> "" Then
                 ' The error report gets an "error_" prefix so it can be told apart from a normal
@@ -1211,6 +1216,8 @@ Partial Module post
             endHTML(swHTMLReports, showRpt, htmlFilePath)
 
         Catch XMLex As XmlException
+            ' The report file opened before parsing is closed first; it stays empty.
+            If swHTMLReports IsNot Nothing Then swHTMLReports.Close()
             ' Recreate the report file with an error message
             If pathReport <> "" Then
                 ' The handlers are checked in order, so this one only receives XML parse errors
@@ -1241,6 +1248,8 @@ Partial Module post
 
 
         Catch Ex2 As Exception
+            ' The report file opened before parsing is closed first; it stays empty.
+            If swHTMLReports IsNot Nothing Then swHTMLReports.Close()
             ' Recreate the report file with an error message
             If pathReport <> "" Then
                 ' Every other exception ends here, for example a negative length in the masking

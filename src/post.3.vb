@@ -330,7 +330,8 @@ Partial Module post
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                     End If
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
-                    If iSSNCounter > 0 Then
+                    ' A rule goes between records but not after the last one.
+                    If iSSNCounter < arrSSNVerification.Count - 1 Then
                         htmlText = RTrim(htmlText) & vbTab & vbTab & "<hr class=""hr2""/>" & vbCrLf
                     End If
                     iSSNCounter += 1

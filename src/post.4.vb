@@ -197,7 +197,7 @@ Partial Module post
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=" & Chr(34) & "right" & Chr(34) & ">" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=" & Chr(34) & "invalid" & Chr(34) & ">" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "INVALID ACCOUNT NUMBER <br/>" & vbCrLf
-                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "<img alt=" & Chr(34) & "INVALID" & Chr(34) & "src=" & Chr(34) & "https://images.example/images/invalid.png" & Chr(34) & ">" & vbCrLf
+                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "<img alt=" & Chr(34) & "INVALID" & Chr(34) & " src=" & Chr(34) & "https://images.example/images/invalid.png" & Chr(34) & ">" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
                 Case 5
@@ -261,7 +261,7 @@ Partial Module post
                     If arrPOEPhoneSearchList.Count.Equals(0) Then
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Nothing Returned<br><br>" & vbCrLf
                     Else
-                        Dim intCntr As Integer
+                        Dim intCntr As Integer = 0
                         For Each pl In arrPOEPhoneSearchList
                             With pl
                                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=" & Chr(34) & "address" & Chr(34) & ">" & vbCrLf
@@ -281,12 +281,12 @@ Partial Module post
                             End With
                         Next
                     End If
+                    htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
                 End With
             Next
             ' The employer list is released after rendering. It must be filled again before
             ' another call with employerVerification set, or the arrPOE.Count check above throws.
             arrPOE = Nothing
-            htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
         End If
         htmlText = RTrim(htmlText) & vbTab & "</div>" & vbCrLf
     End Sub

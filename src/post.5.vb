@@ -162,7 +162,7 @@ Module post
 
                 ' iR + 1 stays within the arrays, because iR never goes past Length - 2.
                 If zcount > 1 And iR <> zcount And _
-                    RefFirstName(iR + 1) <> "" Or RefLastName(iR + 1) <> "" Or RefPhone(iR + 1) <> "" Then
+                    (RefFirstName(iR + 1) <> "" Or RefLastName(iR + 1) <> "" Or RefPhone(iR + 1) <> "") Then
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "<hr class=""hr2""/>" & vbCrLf
                 End If
             Next
@@ -202,7 +202,7 @@ Module post
                 ElseIf (rInq.CompanyCity <> "" And rInq.CompanyState = "" And rInq.CompanyZip <> "") Then
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(rInq.CompanyCity) & ", " & "N/S " & encodeText(rInq.CompanyZip) & "<br/>" & vbCrLf
                 ElseIf (rInq.CompanyCity <> "" And rInq.CompanyState <> "" And rInq.CompanyZip = "") Then
-                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(rInq.CompanyCity) & ",  " & "N/S " & "<br/>" & vbCrLf
+                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(rInq.CompanyCity) & ", " & encodeText(rInq.CompanyState) & " " & "N/S " & "<br/>" & vbCrLf
                 Else
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & "N/S , N/S N/S<br/>" & vbCrLf
                 End If
@@ -252,7 +252,7 @@ Module post
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "CBal: " & encodeText(skipResp.CurrentBalance) & " <br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "Past Due: " & encodeText(skipResp.PastDueBalance) & " <br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "Rating: " & encodeText(skipResp.Rating) & "<br/>" & vbCrLf
-                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "# First Notices: " & encodeText(skipResp.FirstNotices)
+                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "# First Notices: " & encodeText(skipResp.FirstNotices) & " <br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "# Bad Checks: " & encodeText(skipResp.BadChecks) & " <br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "Terms: " & encodeText(skipResp.LoanLength) & "x" & encodeText(skipResp.MonthlyAmount) & "<br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "Notes: " & encodeText(skipResp.Notes) & vbCrLf

@@ -79,9 +79,8 @@ Partial Module post
 				fAddr = .Addr1 : fCity = .City1 : fState = .State1 : fZip = .Zip1
 				_PIVVerification.Addr1 = .Addr1 : _PIVVerification.City1 = .City1 : _PIVVerification.State1 = .State1 : _PIVVerification.Zip1 = .Zip1
 			Else
-				' All date tests are strict. If the two highest dates are equal, no branch matches
-				' and the PIV address stays as passed in.
-				If (.Addr1DC > .Addr2DC) And (.Addr1DC > .Addr3DC) Then
+				' When the two highest dates are equal, the lower-numbered address is taken.
+				If (.Addr1DC >= .Addr2DC) And (.Addr1DC >= .Addr3DC) Then
 					fAddr = .Addr1 : fCity = .City1 : fState = .State1 : fZip = .Zip1
 					_PIVVerification.Addr1 = .Addr1 : _PIVVerification.City1 = .City1 : _PIVVerification.State1 = .State1 : _PIVVerification.Zip1 = .Zip1
 					' If the remaining two dates are equal, neither inner branch runs and the
@@ -93,7 +92,7 @@ Partial Module post
 						sAddr = .Addr3 : sCity = .City3 : sState = .State3 : sZip = .Zip3
 						tAddr = .Addr2 : tCity = .City2 : tState = .State2 : tZip = .Zip2
 					End If
-				ElseIf (.Addr2DC > .Addr1DC) And (.Addr2DC > .Addr3DC) Then
+				ElseIf (.Addr2DC > .Addr1DC) And (.Addr2DC >= .Addr3DC) Then
 					fAddr = .Addr2 : fCity = .City2 : fState = .State2 : fZip = .Zip2
 					_PIVVerification.Addr1 = .Addr2 : _PIVVerification.City1 = .City2 : _PIVVerification.State1 = .State2 : _PIVVerification.Zip1 = .Zip2
 					If (.Addr1DC > .Addr3DC) And (.Addr1DC < .Addr2DC) Then
@@ -135,7 +134,7 @@ Partial Module post
 		If Len(RTrim(strPhone)) <> 10 Then
 			Return RTrim(strPhone)
 		Else
-			Return "(" & Left(strPhone, 3) & ")" & Mid(strPhone, 4, 3) & "-" & Right(strPhone, 4)
+			Return "(" & Left(strPhone, 3) & ")" & Mid(strPhone, 4, 3) & "-" & Right(RTrim(strPhone), 4)
 		End If
 
 	End Function

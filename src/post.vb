@@ -6,6 +6,7 @@ Imports System.Net.Sockets
 Imports System.Collections.CollectionBase
 Partial Module post
     Dim TryCount As Integer
+    Dim PortCount As Integer
     Public Sub HandleRequest(ByRef destURL As String, ByRef port As Integer, ByRef sendPath As String, ByRef sendFile As String, ByRef showRpt As String, ByRef pathReport As String)
         Dim tc As New TcpClient
         Dim readEx As New StreamReader(RTrim(sendPath & sendFile))
@@ -38,11 +39,14 @@ Partial Module post
             str.Read(RecBuff, 0, 0)
             str.Write(System.Text.Encoding.ASCII.GetBytes(vbCrLf), 0, 2)
             str.ReadTimeout = 45000 '45 Seconds
-            ' Bytes read here stay in RecBuff; Response gets only what the StreamReader reads
-            ' after this.
+            ' The first chunk read here is kept in front of the rest of the reply, so the reader
+            ' decodes the whole reply, even a character split between the two reads.
             Totalbytes = str.Read(RecBuff, 0, RecBuff.Length)
-            Dim StrmData As String = Totalbytes.ToString
-            Dim reader As New StreamReader(str)
+            Dim StrmData As New MemoryStream
+            StrmData.Write(RecBuff, 0, Totalbytes)
+            str.CopyTo(StrmData)
+            StrmData.Position = 0
+            Dim reader As New StreamReader(StrmData)
             Response = reader.ReadToEnd()
             ' An empty reply counts as a socket failure so the next port is tried; TryCount is
             ' module-level, so after six empty replies across calls an empty reply is written
@@ -102,8 +106,8 @@ Partial Module post
             sw.Dispose()
             sw.Close()
             Response = ""
-            ' Socket and IO failures retry recursively on the next port; other failures go to the
-            ' report with an empty reply or are only logged.
+            ' Socket and IO failures retry recursively on the next port, up to the limit in
+            ' portHandle; other failures go to the report with an empty reply or are only logged.
             portHandle(destURL, port, sendPath, sendFile, showRpt, pathReport)
         Catch exF As IO.IOException
             WriteErrorLog(exF.Message, destURL, sendPath, sendFile, port, pathReport)
@@ -133,6 +137,10 @@ Partial Module post
     End Sub
 
     Private Sub portHandle(ByRef destURL As String, ByRef port As Integer, ByRef sendPath As String, ByRef sendFile As String, ByRef showRpt As String, ByRef pathReport As String)
+        ' The post is tried again at most 24 times, once for each port of 7015..7038; after that
+        ' the error log of the last port tried is the outcome.
+        PortCount += 1
+        If PortCount > 24 Then Exit Sub
         ' port is ByRef, so the caller's value moves to the port actually tried.
         port += 1
         ' Keeps retries within 7015..7038: 7038 steps to 7039 and wraps to 7015, and any port at

@@ -284,6 +284,7 @@ Partial Module post
                     End Select
                 End If
             Loop
+            reader.Close()
 
             ' These cross-checks run after the whole file is read, because a service flag can
             ' appear before or after the field it needs.

@@ -21,8 +21,9 @@ Module VerificationService
         Loop
     End Sub
 
-    ' Reads until the request parses, acknowledges it, then sends the answer, which the client reads
-    ' until the connection closes; the client's trailing CRLF is read before closing.
+    ' Reads until the request parses, then sends the answer without whitespace between elements,
+    ' which the client reads until the connection closes; the client's trailing CRLF is read before
+    ' closing.
     Private Sub Serve(ByVal client As TcpClient)
         Dim stream As NetworkStream = client.GetStream()
         Dim received As New IO.MemoryStream, buffer(8191) As Byte, request As XElement = Nothing
@@ -35,9 +36,7 @@ Module VerificationService
             Catch ex As Xml.XmlException
             End Try
         Loop
-        Send(stream, "ACK")
-        Threading.Thread.Sleep(300)
-        Send(stream, Answer(request).ToString())
+        Send(stream, Answer(request).ToString(SaveOptions.DisableFormatting))
         client.Client.Shutdown(SocketShutdown.Send)
         Do While stream.Read(buffer, 0, buffer.Length) > 0
         Loop
@@ -147,10 +146,11 @@ Module VerificationService
                </SSNLookup>
     End Function
 
-    ' The listings on record under a phone number; no element at all when there are none.
+    ' The listings on record under a phone number; an empty element, start and end tag, when there
+    ' are none.
     Private Function Lookup(ByVal name As String, ByVal phone As String) As XElement
         Dim listings = records.<Listing>.Where(Function(l) phone <> "" AndAlso l.@Phone = Digits(phone)).ToList()
-        If listings.Count = 0 Then Return Nothing
+        If listings.Count = 0 Then Return New XElement(name, "")
         Return <<%= name %>>
                    <%= From l In listings Select
                        <PhoneSearch>

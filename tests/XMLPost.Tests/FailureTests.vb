@@ -10,6 +10,12 @@ Public Class FailureTests
             Assert.Contains("Host: 127.0.0.1:" & (service.Port - 1) & ", File Name: request.xml", log.<ErrorMessage>.Value)
             Assert.Contains("Port: " & service.Port, File.ReadAllText(Path.Combine(dir, "reports", "request.html")))
         End Using
+
+        ' With no port of 7015..7038 answering, the retries end and the last refusal stays logged.
+        dir = Folder()
+        Assert.Equal(0, XMLPost(dir, "request.xml", "127.0.0.1:" & FreePort(), "NOSHOW", ".\reports"))
+        Assert.Equal("ErrorResponse", XElement.Load(Path.Combine(dir, "reports", "error_request.xml")).Name.LocalName)
+        Assert.False(File.Exists(Path.Combine(dir, "reports", "request.html")))
     End Sub
 
     ' Job 6: a malformed answer gives error_<name>.html with the parser's message, and an answer
@@ -24,34 +30,5 @@ Public Class FailureTests
         dir = Folder()
         Answering(port, "no markup at all", Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW", ".\reports"))
         Assert.Contains("Please check the information submitted", File.ReadAllText(Path.Combine(dir, "reports", "error_request.html")))
-    End Sub
-
-    ' Serves one connection on port as the service does, with the given answer, while run runs.
-    Private Sub Answering(ByVal port As Integer, ByVal answer As String, ByVal run As Action)
-        Dim listener As New TcpListener(IPAddress.Loopback, port)
-        listener.Start()
-        Dim server As Task = Task.Run(
-            Sub()
-                Using client As TcpClient = listener.AcceptTcpClient()
-                    Dim stream As NetworkStream = client.GetStream()
-                    Dim buffer(8191) As Byte, received As String = ""
-                    Do Until received.Contains("</Request>")
-                        received &= Text.Encoding.UTF8.GetString(buffer, 0, stream.Read(buffer, 0, buffer.Length))
-                    Loop
-                    stream.Write(Text.Encoding.UTF8.GetBytes("ACK"), 0, 3)
-                    Threading.Thread.Sleep(300)
-                    Dim data As Byte() = Text.Encoding.UTF8.GetBytes(answer)
-                    stream.Write(data, 0, data.Length)
-                    client.Client.Shutdown(SocketShutdown.Send)
-                    Do While stream.Read(buffer, 0, buffer.Length) > 0
-                    Loop
-                End Using
-            End Sub)
-        Try
-            run()
-            Assert.True(server.Wait(10000))
-        Finally
-            listener.Stop()
-        End Try
     End Sub
 End Class

@@ -23,6 +23,7 @@ Public Class ReportTests
             Assert.Contains("Account Number - 1234****", bank)
             Assert.Contains("TRANSACTION VERIFIED", bank)
             Assert.Contains("Contoso Foods Payroll (555)010-0202", Section(html, "employernumber"))
+            Assert.Contains("Mary Jones", Section(html, "landlordnumber"))
             Assert.Contains("Oakwood Apartments (555)010-0404", Section(html, "landlordnumber"))
             Assert.Contains("5 Birch Lane", Section(html, "personalref"))
             Assert.Contains("Acme Rentals : 5550100800", Section(html, "reportinquiry"))
@@ -46,6 +47,33 @@ Public Class ReportTests
         For Each id As String In {"phonelookup", "reportinquiry", "alert1one"}
             Assert.Contains("Nothing Returned", Section(html, id))
         Next
+    End Sub
+
+    ' Job 5: a home phone with no listings says Nothing Returned, and the sections after its
+    ' lookup keep their own data.
+    <Fact>
+    Public Sub LookupWithoutListingsSaysNothingReturned()
+        Dim dir As String = Folder("HomePhone", "5550109999")
+        Using service As New Service()
+            XMLPost(dir, "request.xml", "127.0.0.1:" & service.Port, "NOSHOW", ".\reports")
+        End Using
+        Dim html As String = File.ReadAllText(Path.Combine(dir, "reports", "request.html"))
+        Assert.Contains("Nothing Returned", Section(html, "phonelookup"))
+        Assert.Contains("Contoso Foods Payroll (555)010-0202", Section(html, "employernumber"))
+        Assert.Contains("Account Number: A-7781", Section(html, "alert1one"))
+    End Sub
+
+    ' Job 5: an answer without the employer's phone says Nothing Returned, and the section closes
+    ' only the blocks it opened.
+    <Fact>
+    Public Sub EmployerWithoutPhoneSaysNothingReturned()
+        Dim port As Integer = FreePort()
+        Dim dir As String = Folder()
+        Answering(port, "<SolneTiaResponses><RequestSettings><EmploymentVerification>ON</EmploymentVerification></RequestSettings></SolneTiaResponses>",
+                  Sub() XMLPost(dir, "request.xml", "127.0.0.1:" & port, "NOSHOW", ".\reports"))
+        Dim employer As String = Section(File.ReadAllText(Path.Combine(dir, "reports", "request.html")), "employernumber")
+        Assert.Contains("Nothing Returned", employer)
+        Assert.Equal(Text.RegularExpressions.Regex.Matches(employer, "<div").Count, Text.RegularExpressions.Regex.Matches(employer, "</div>").Count)
     End Sub
 
     ' Job 5: the other four outcomes of the bank check.

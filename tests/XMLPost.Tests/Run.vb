@@ -66,6 +66,33 @@ Public Module Run
         End Try
     End Function
 
+    ' Serves one connection on port as the service does, with the given answer, while run runs.
+    Public Sub Answering(ByVal port As Integer, ByVal answer As String, ByVal run As Action)
+        Dim listener As New TcpListener(IPAddress.Loopback, port)
+        listener.Start()
+        Dim server As Task = Task.Run(
+            Sub()
+                Using client As TcpClient = listener.AcceptTcpClient()
+                    Dim stream As NetworkStream = client.GetStream()
+                    Dim buffer(8191) As Byte, received As String = ""
+                    Do Until received.Contains("</Request>")
+                        received &= Text.Encoding.UTF8.GetString(buffer, 0, stream.Read(buffer, 0, buffer.Length))
+                    Loop
+                    Dim data As Byte() = Text.Encoding.UTF8.GetBytes(answer)
+                    stream.Write(data, 0, data.Length)
+                    client.Client.Shutdown(SocketShutdown.Send)
+                    Do While stream.Read(buffer, 0, buffer.Length) > 0
+                    Loop
+                End Using
+            End Sub)
+        Try
+            run()
+            Assert.True(server.Wait(10000))
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+
     ' The text of the report's section with the given id, up to the next section.
     Public Function Section(ByVal html As String, ByVal id As String) As String
         Dim start As Integer = html.IndexOf("<div id=""" & id & """>")

@@ -15,7 +15,7 @@ Partial Module post
         Dim newPOE As New POE
         Dim shortLength As Short
         Dim location2Short As Short
-        Dim swHTMLReports As Object
+        Dim swHTMLReports As Object = Nothing
         Dim htmlFilePath As String
         ' The reference index and the phone-listing index are module-level and must start at zero
         ' for each answer, or reference data would be filed under the slots used by the previous

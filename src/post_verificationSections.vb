@@ -29,8 +29,8 @@ Partial Module post
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=" & Chr(34) & "left" & Chr(34) & ">" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Address: <br/>" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=" & Chr(34) & "address" & Chr(34) & ">" & vbCrLf
-                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.Addr1) & "<br/>" & vbCrLf
-                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.City1) & ", " & encodeHtml(.State1) & " " & encodeHtml(.Zip1) & vbCrLf
+                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.Addr1) & "<br/>" & vbCrLf
+                    htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.City1) & ", " & encodeText(.State1) & " " & encodeText(.Zip1) & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
 
@@ -111,14 +111,14 @@ Partial Module post
                     With pls
                         htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=" & Chr(34) & "wrap" & Chr(34) & ">" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=" & Chr(34) & "middle" & Chr(34) & ">" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.plFirstName) & " " & encodeHtml(.plLastName) & "<br/>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.plListingName) & "<br/>" & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.plFirstName) & " " & encodeText(.plLastName) & "<br/>" & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.plListingName) & "<br/>" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "<p class=" & Chr(34) & "address" & Chr(34) & ">" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeHtml(.plAddress) & "<br/>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeHtml(.plCity) & ", " & encodeHtml(.plState) & " " & encodeHtml(.plZip) & "<br/>" & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(.plAddress) & "<br/>" & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(.plCity) & ", " & encodeText(.plState) & " " & encodeText(.plZip) & "<br/>" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "</p>" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "<span>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeHtml(formatPhone(.plPhone)) & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & vbTab & encodeText(formatPhone(.plPhone)) & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "</span>" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
@@ -158,11 +158,11 @@ Partial Module post
                 htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=" & Chr(34) & "left" & Chr(34) & ">" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Institution: <br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=" & Chr(34) & "address" & Chr(34) & ">" & vbCrLf
-                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(RTrim(BankName)) & " / " & encodeHtml(formatPhone(BankPhone)) & "<br/>" & vbCrLf
-                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(RTrim(BankAddress)) & "<br/>" & vbCrLf
+                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(RTrim(BankName)) & " / " & encodeText(formatPhone(BankPhone)) & "<br/>" & vbCrLf
+                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(RTrim(BankAddress)) & "<br/>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
-                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Route Number - " & encodeHtml(RTrim(BankRoute)) & "<br/>" & vbCrLf
-                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Account Number - " & encodeHtml(RTrim(AccountNumber)) & vbCrLf
+                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Route Number - " & encodeText(RTrim(BankRoute)) & "<br/>" & vbCrLf
+                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Account Number - " & encodeText(RTrim(AccountNumber)) & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
             Else
                 htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=" & Chr(34) & "left" & Chr(34) & ">" & vbCrLf
@@ -246,11 +246,11 @@ Partial Module post
                     Else
                         htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=" & Chr(34) & "left" & Chr(34) & ">" & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<span>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.POECompany) & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.POECompany) & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</span> <br/>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Phone: " & encodeHtml(formatPhone(.POEPhone)) & "<br/>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & encodeHtml(.POEAddress) & "<br/>" & vbCrLf
-                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & encodeHtml(.POECity) & ", " & encodeHtml(.POEState) & " " & encodeHtml(.POEZip) & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "Phone: " & encodeText(formatPhone(.POEPhone)) & "<br/>" & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & encodeText(.POEAddress) & "<br/>" & vbCrLf
+                        htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & encodeText(.POECity) & ", " & encodeText(.POEState) & " " & encodeText(.POEZip) & vbCrLf
                         htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
                     End If
 
@@ -265,12 +265,12 @@ Partial Module post
                         For Each pl In arrPOEPhoneSearchList
                             With pl
                                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=" & Chr(34) & "address" & Chr(34) & ">" & vbCrLf
-                                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.ListingName) & " " & encodeHtml(formatPhone(.Phone)) & "<br/>" & vbCrLf
+                                htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.ListingName) & " " & encodeText(formatPhone(.Phone)) & "<br/>" & vbCrLf
                                 ' Blank address or city lines are left out. State and Zip print
                                 ' only as part of the city line, so they are dropped when City is
                                 ' empty.
-                                If .Address <> "" Then htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.Address) & "<br/>" & vbCrLf
-                                If .City <> "" Then htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeHtml(.City) & ", " & encodeHtml(.State) & " " & encodeHtml(.Zip) & vbCrLf
+                                If .Address <> "" Then htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.Address) & "<br/>" & vbCrLf
+                                If .City <> "" Then htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(.City) & ", " & encodeText(.State) & " " & encodeText(.Zip) & vbCrLf
                                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                                 ' intCntr counts from zero, so the last listing has index nums -
                                 ' 1. With 3 listings, rules follow indexes 0 and 1 only.
@@ -290,14 +290,5 @@ Partial Module post
         End If
         htmlText = RTrim(htmlText) & vbTab & "</div>" & vbCrLf
     End Sub
-
-    ''' <summary>
-    ''' Every displayed field passes through here. Convert.ToString turns Nothing into "", and
-    ''' HtmlEncode escapes characters such as &lt;, &gt; and &amp; so field text is shown literally
-    ''' instead of being parsed as markup.
-    ''' </summary>
-    Private Function encodeHtml(ByVal value As Object) As String
-        Return WebUtility.HtmlEncode(Convert.ToString(value))
-    End Function
 
 End Module

@@ -97,7 +97,7 @@ Partial Module post
 
     'run time vars
 
-    Private testStr As String
+    Private packetMessage As String
 
 
     Public Sub ParseCommandLineArgs(ByRef destURL As String, ByRef port As Integer, ByRef sendPath As String, ByRef sendFile As String, ByRef showRpt As String, ByRef pathReport As String)
@@ -229,28 +229,25 @@ Partial Module post
                             tname = reader.Name
                             checkDate(tvalue, tname)
                         Case "SSN"
-                            ' The text goes into tname and the element name into tvalue. The check
-                            ' routines take (value, name) in that order, so the pairing still
-                            ' matches.
-                            tname = reader.ReadString
-                            tvalue = reader.Name
-                            checkSSN(tname, tvalue, ssnSet)
+                            tvalue = reader.ReadString
+                            tname = reader.Name
+                            checkSSN(tvalue, tname, ssnSet)
                         Case "HomePhone", "EmployerPhone", "Ref1Phone", "Ref2Phone", "Ref3Phone", "Ref4Phone", "LandlordPhone"
-                            tname = reader.ReadString
-                            tvalue = reader.Name
-                            checkPhone(tname, tvalue, phoneSet, refphoneSet, empphoneSet, llphoneSet)
+                            tvalue = reader.ReadString
+                            tname = reader.Name
+                            checkPhone(tvalue, tname, phoneSet, refphoneSet, empphoneSet, llphoneSet)
                         Case "BankRoute", "BankCheckAmount", "BankAccountNumber", "BankCheckNumber"
-                            tname = reader.ReadString
-                            tvalue = reader.Name
-                            checkBank(tname, tvalue, bankrouteSet, bankchkamtSet, bankacctnumSet, bankchknumSet)
+                            tvalue = reader.ReadString
+                            tname = reader.Name
+                            checkBank(tvalue, tname, bankrouteSet, bankchkamtSet, bankacctnumSet, bankchknumSet)
                         Case "State", "EmployerState", "LandlordState"
-                            tname = reader.ReadString
-                            tvalue = reader.Name
-                            checkState(tname, tvalue)
+                            tvalue = reader.ReadString
+                            tname = reader.Name
+                            checkState(tvalue, tname)
                         Case "Zip", "EmployerZip", "LandlordZip"
-                            tname = reader.ReadString
-                            tvalue = reader.Name
-                            checkZip(tname, tvalue)
+                            tvalue = reader.ReadString
+                            tname = reader.Name
+                            checkZip(tvalue, tname)
                         Case "PersonalVerification"
                             ' Only "y", in any case, turns a service on. Any other value, or an
                             ' absent element, leaves it off.
@@ -372,7 +369,7 @@ Partial Module post
             ' The exception is logged first and then shown in a report written to the same
             ' location the validation report would use.
             WriteErrorLog(ex.Message, destURL, sendPath, sendFile, port, pathReport)
-            Dim fyleW As StreamWriter
+            Dim fileWriter As StreamWriter
 
             If pathReport <> "" And rtn = True Then
                 sendFile = "error_" & sendFile
@@ -381,12 +378,12 @@ Partial Module post
                 If pathReport.Contains("\\") Then
                     pathReport.Replace("\\", "\")
                 End If
-                fyleW = New StreamWriter(RTrim(pathReport))
+                fileWriter = New StreamWriter(RTrim(pathReport))
             Else
                 sendFile = "error_" & sendFile
                 pos = InStr(sendFile, ".")
                 sendPath = sendPath & (Left(sendFile, pos)) & "html"
-                fyleW = New StreamWriter(RTrim(sendPath))
+                fileWriter = New StreamWriter(RTrim(sendPath))
             End If
             startHTML()
             openContainment()
@@ -406,9 +403,9 @@ Partial Module post
             closeContainment()
 
             If pathReport <> "" And rtn = True Then
-                endHTML(fyleW, "SHOW", pathReport)
+                endHTML(fileWriter, "SHOW", pathReport)
             Else
-                endHTML(fyleW, "SHOW", sendPath)
+                endHTML(fileWriter, "SHOW", sendPath)
             End If
             Return False
         End Try

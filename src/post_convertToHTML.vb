@@ -14,7 +14,7 @@ Partial Module post
 
         Dim newPOE As New POE
         Dim shortLength As Short
-        Dim location2Short As Short
+        Dim pos As Short
         Dim swHTMLReports As Object = Nothing
         Dim htmlFilePath As String
         ' The reference index and the phone-listing index are module-level and must start at zero
@@ -30,14 +30,14 @@ Partial Module post
                 ' InStr gives the 1-based position of the first dot, and Left keeps the name up to
                 ' and including it. For example, "req123.xml" becomes "req123.html", and "a.b.xml"
                 ' becomes "a.html". Without a dot, InStr gives 0 and the name is just "html".
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = pathReport & Left(reqFile, pos) & "html"
                 ' The file is opened before parsing, so an unusable folder raises an IOException
                 ' before any XML is read.
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = sendPath & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
 
@@ -897,18 +897,18 @@ Partial Module post
                                         Reader.MoveToFirstAttribute()
                                         If Reader.Value = "MESSAGE" Then
                                             Reader.MoveToNextAttribute()
-                                            testStr = Reader.Value
+                                            packetMessage = Reader.Value
                                             ' InStrRev returns 0 when the phrase is absent. The
                                             ' codes are 1 verified, 2 declined, 3 bad routing
                                             ' number, 4 bad account number, and 5 any other
                                             ' message. The first phrase found in this order wins.
-                                            If InStrRev(testStr, "Transaction Verified") <> 0 Then
+                                            If InStrRev(packetMessage, "Transaction Verified") <> 0 Then
                                                 iTranResp = 1
-                                            ElseIf InStrRev(testStr, "Transaction Declined") <> 0 Then
+                                            ElseIf InStrRev(packetMessage, "Transaction Declined") <> 0 Then
                                                 iTranResp = 2
-                                            ElseIf InStrRev(testStr, "Invalid Routing Number") <> 0 Then
+                                            ElseIf InStrRev(packetMessage, "Invalid Routing Number") <> 0 Then
                                                 iTranResp = 3
-                                            ElseIf InStrRev(testStr, "Invalid Account Number") <> 0 Then
+                                            ElseIf InStrRev(packetMessage, "Invalid Account Number") <> 0 Then
                                                 iTranResp = 4
                                             Else
                                                 iTranResp = 5
@@ -1188,13 +1188,13 @@ Partial Module post
                 ' The error report gets an "error_" prefix so it can be told apart from a normal
                 ' report. Because reqFile is ByRef, the caller's file name changes too.
                 reqFile = "error_" & reqFile
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = pathReport & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
                 reqFile = "error_" & reqFile
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = sendPath & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
 
@@ -1223,13 +1223,13 @@ Partial Module post
                 ' The handlers are checked in order, so this one only receives XML parse errors
                 ' and the empty-answer case raised above.
                 reqFile = "error_" & reqFile
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = pathReport & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
                 reqFile = "error_" & reqFile
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = sendPath & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
 
@@ -1255,13 +1255,13 @@ Partial Module post
                 ' Every other exception ends here, for example a negative length in the masking
                 ' step or a failed value conversion while reading.
                 reqFile = "error_" & reqFile
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = pathReport & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = pathReport & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             Else
                 reqFile = "error_" & reqFile
-                location2Short = InStr(reqFile, ".")
-                htmlFilePath = sendPath & Left(reqFile, location2Short) & "html"
+                pos = InStr(reqFile, ".")
+                htmlFilePath = sendPath & Left(reqFile, pos) & "html"
                 swHTMLReports = New StreamWriter(RTrim(htmlFilePath))
             End If
             startHTML()

@@ -24,7 +24,7 @@ Module post
         'LANDLORD VERIFICATION
         htmlText = RTrim(htmlText) & vbTab & "<div id=""landlordnumber"">" & vbCrLf
         htmlText = RTrim(htmlText) & vbTab & vbTab & "<h2>Landlord Phone Number Verification:</h2>" & vbCrLf
-        Dim z As Integer
+        Dim intCntr As Integer
         ' arrLLPhoneSearchList is only read when verification was requested, so it may be Nothing
         ' when landlordVerification is False.
         If landlordVerification = False Then 'no verification required
@@ -37,7 +37,7 @@ Module post
             htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & "Nothing Returned" & vbCrLf
             htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
         Else
-            Dim t As Integer = arrLLPhoneSearchList.Count
+            Dim nums As Integer = arrLLPhoneSearchList.Count
 
             'LANDLORD INFO
             htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=""left"">" & vbCrLf
@@ -72,13 +72,13 @@ Module post
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & vbTab & encodeText(LLPhoneSearchVar.City) & ", " & encodeText(LLPhoneSearchVar.State) & " " & encodeText(LLPhoneSearchVar.Zip) & vbCrLf
                 End If
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
-                ' z starts at the Integer default of 0. A rule goes between entries but not after
-                ' the last one. For example, with t = 3 it is written after z = 0 and z = 1 but
-                ' not after z = 2.
-                If (t > 1 And z <> t - 1) Then
+                ' intCntr starts at the Integer default of 0. A rule goes between entries but not
+                ' after the last one. For example, with nums = 3 it is written after intCntr = 0 and
+                ' intCntr = 1 but not after intCntr = 2.
+                If (nums > 1 And intCntr <> nums - 1) Then
                     htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<hr class=""hr1""/>" & vbCrLf
                 End If
-                z = z + 1
+                intCntr = intCntr + 1
             Next
             htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
 
@@ -182,7 +182,7 @@ Module post
             htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
             htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
         Else
-            Dim o As Integer = 0
+            Dim intCntr As Integer = 0
             For Each rInq As Inquiry In arrInquiryList
                 htmlText = RTrim(htmlText) & vbTab & vbTab & "<div class=""wrap"">" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "<div class=""middle"">" & vbCrLf
@@ -209,11 +209,11 @@ Module post
                 htmlText = RTrim(htmlText) & vbTab & vbTab & vbTab & "</div>" & vbCrLf
                 htmlText = RTrim(htmlText) & vbTab & vbTab & "</div>" & vbCrLf
                 ' The separator follows the same rule as the landlord list. For example, with 3
-                ' inquiries, o = 0 and o = 1 get a rule and o = 2 does not.
-                If (arrInquiryList.Count > 1 And o <> arrInquiryList.Count - 1) Then
+                ' inquiries, intCntr = 0 and intCntr = 1 get a rule and intCntr = 2 does not.
+                If (arrInquiryList.Count > 1 And intCntr <> arrInquiryList.Count - 1) Then
                     htmlText = RTrim(htmlText) & vbTab & vbTab & "<hr class=""hr2""/>" & vbCrLf
                 End If
-                o = o + 1
+                intCntr = intCntr + 1
             Next
         End If
         htmlText = RTrim(htmlText) & vbTab & "</div>" & vbCrLf

@@ -12,11 +12,11 @@ Public Class XMLPost
     Public Shared Sub Main()
         Dim default_server As String = "postserver.example"
         Dim default_port As Integer = 7001
-        Dim default_endpoint As String = "NOSHOW"
-        Dim application As String = ""
+        Dim show_report As String = "NOSHOW"
+        Dim report_path As String = ""
         Dim InputFile As String = ""
         Dim InputPath As String = ""
-        post.ParseCommandLineArgs(default_server, default_port, InputPath, InputFile, default_endpoint, application)
+        post.ParseCommandLineArgs(default_server, default_port, InputPath, InputFile, show_report, report_path)
 
         ' The path is joined by plain concatenation, so InputPath must be empty or end with a
         ' separator. The extension test is case-sensitive, so "data.XML" is rejected.
@@ -30,9 +30,9 @@ Public Class XMLPost
 
         Dim ip_addr As String = ""
         Dim error_code As Integer = 0
-        If post.precheck(InputPath, InputFile, default_port, application, ip_addr, error_code) Then
+        If post.precheck(InputPath, InputFile, default_port, report_path, ip_addr, error_code) Then
             ' if things pass pre_check, posts the file to the server
-            post.HandleRequest(default_server, default_port, InputPath, InputFile, default_endpoint, application)
+            post.HandleRequest(default_server, default_port, InputPath, InputFile, show_report, report_path)
         End If
 
     End Sub

@@ -58,7 +58,7 @@ Partial Module post
             Dim n As Integer = InStrRev(Response, ">", , CompareMethod.Text)
             ' Cuts everything after the last ">", e.g. "<a/>" plus CRLF keeps 4 of 6 characters; a
             ' reply with no ">" becomes empty.
-            Response = Left(Response, Len(Response) - (Len(Response) - n))
+            Response = Left(Response, n)
             sw.Write(Response)
             str.Close()
             str.Dispose()

@@ -110,7 +110,7 @@ Partial Module post
             ' With no arguments, every ByRef parameter keeps the value the caller passed in.
             If xargs.Count <> 0 Then
                 ' first argument is the input file name
-                sendFile = xargs.Item(0).ToString
+                sendFile = xargs.Item(0)
                 xargs.Item(0).Remove(0, xargs.Item(0).Length)
 
                 ' The path is split at the last backslash, so "C:\in\req.xml" gives sendPath
@@ -127,7 +127,7 @@ Partial Module post
                 End If
                 ' second argument is the destination (optional)
                 If xargs.Count > 1 Then
-                    destURL = xargs.Item(1).ToString
+                    destURL = xargs.Item(1)
 
                     ' look for a port
                     i = InStrRev(destURL, ":", , vbTextCompare)
@@ -141,12 +141,12 @@ Partial Module post
                 If xargs.Count > 2 Then
                     ' Upper-cased so later comparisons against "SHOW" do not depend on how the
                     ' argument was typed.
-                    showRpt = xargs.Item(2).ToString.ToUpper
+                    showRpt = xargs.Item(2).ToUpper
                 End If
 
                 ' fourth argument is alterante display path (optional)
                 If xargs.Count > 3 Then
-                    pathReport = xargs.Item(3).ToString
+                    pathReport = xargs.Item(3)
                     ' A trailing backslash is added so report file names can be appended directly.
                     If Not pathReport.EndsWith("\") Then
                         pathReport = pathReport & "\"

@@ -13,7 +13,6 @@ Partial Module post
     Sub ConvertToHTML(ByRef sendPath As String, ByRef reqFile As String, ByRef xmlStream As String, ByRef showRpt As String, ByRef pathReport As String)
 
         Dim newPOE As New POE
-        Dim shortLength As Short
         Dim pos As Short
         Dim swHTMLReports As Object = Nothing
         Dim htmlFilePath As String
@@ -881,14 +880,10 @@ Partial Module post
                                         ' "123456789" becomes "12345****". A value shorter than
                                         ' four characters makes the length negative, Left then
                                         ' throws, and the general handler writes the error report.
-                                        shortLength = BankRoute.Length
-                                        shortLength = shortLength - 4
-                                        BankRoute = Left(BankRoute, shortLength) & "****"
+                                        BankRoute = Left(BankRoute, BankRoute.Length - 4) & "****"
                                     Case "AccountNumber"
                                         AccountNumber = RTrim(Reader.ReadString())
-                                        shortLength = AccountNumber.Length
-                                        shortLength = shortLength - 4
-                                        AccountNumber = Left(AccountNumber, shortLength) & "****"
+                                        AccountNumber = Left(AccountNumber, AccountNumber.Length - 4) & "****"
                                     Case "BankRequest"
                                     Case "Packet"
                                         ' The first attribute is taken as the packet type. Only
